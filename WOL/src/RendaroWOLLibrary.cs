@@ -1,7 +1,6 @@
 using System;
 using Microsoft.VisualBasic;
 using Microsoft.VisualBasic.CompilerServices;
-using System.Linq;
 using System.Net;
 using System.Net.Sockets;
 
@@ -66,8 +65,7 @@ namespace WOL
             }
             catch (Exception ex)
             {
-                Exception Exp = ex;
-                throw Exp;
+                throw ex;
             }
         }
 
@@ -81,9 +79,9 @@ namespace WOL
             byte[] MacData = new byte[6];
             int i;
 
-            string MyMac = Strings.Replace(Mac, " ", "", 1, -1, CompareMethod.Binary);
-            MyMac = Strings.Replace(MyMac, ":", "", 1, -1, CompareMethod.Binary);
-            MyMac = Strings.Replace(MyMac, "-", "", 1, -1, CompareMethod.Binary);
+            string MyMac = Strings.Replace(Mac, " ", "");
+            MyMac = Strings.Replace(MyMac, ":", "");
+            MyMac = Strings.Replace(MyMac, "-", "");
 
             for (i = 0; i <= 5; i++)
             {
