@@ -27,7 +27,7 @@ Class ListViewItemComparer
         Try
             Dim numParts = Split(dotIp, ".")
             For power As Short = 0 To UBound(numParts)
-                num += CDbl(CDbl(numParts(power)) Mod 256) * Math.Pow(256, 4 - power)
+                num += (CDbl(numParts(power)) Mod 256) * Math.Pow(256, 4 - power)
             Next
         Catch ex As Exception
         End Try
